@@ -50,16 +50,17 @@ Public Class PageTests
 
     <Fact>
     Public Sub RemoveTakesOnlyTheSelectedBook()
-        SelectRow(1)
+        SelectRow(5)
+        Dim selected = grid.SelectedItem
         Click("DeleteButton")
-        Assert.Equal(9, Rows().Length)
+        Assert.DoesNotContain(selected, grid.ItemsSource.Cast(Of Object)())
         Assert.Equal(3, Rows().Count(Function(row) row.Contains("ASP, ADO e banco de dados na web")))
         Assert.Null(grid.SelectedItem)
         Click("DeleteButton")
         Assert.Equal(9, Rows().Length)
         SelectRow(1)
         grid.PressKey(Key.Delete)
-        Assert.StartsWith("  1 | A moreninha", Rows()(0))
+        Assert.StartsWith("  1 | 2001 Uma Odisséia no espaço", Rows()(0))
     End Sub
 
     <Fact>

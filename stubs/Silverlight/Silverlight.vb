@@ -231,7 +231,6 @@ Namespace System.Windows.Controls
     End Class
 
     Public Class DataGridRow
-        Inherits FrameworkElement
         Public Property DataContext As Object
         Public Property Background As Media.SolidColorBrush
         Public Property Height As Double = Double.NaN
@@ -286,14 +285,14 @@ Namespace System.Windows.Media
     End Class
 
     Public Class SolidColorBrush
-        Public Property Color As Color
+        Private ReadOnly color As Color
 
         Public Sub New(ByVal color As Color)
-            Me.Color = color
+            Me.color = color
         End Sub
 
         Public Overrides Function ToString() As String
-            Return Color.ToString()
+            Return color.ToString()
         End Function
     End Class
 
