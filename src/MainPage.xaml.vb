@@ -123,8 +123,8 @@ Partial Public Class MainPage
 
 
     ''' <summary>
-    ''' Rows are recycled as the grid scrolls, so the Else branch clears a yellow background left
-    ''' over from an earlier poetry item.
+    ''' Rows are recycled as the grid scrolls, so the Else branch clears a yellow background and the
+    ''' fixed height left over from an earlier poetry item.
     ''' </summary>
     Private Sub DataGrid1_LoadingRow(ByVal sender As System.Object, ByVal e As System.Windows.Controls.DataGridRowEventArgs) Handles DataGrid1.LoadingRow
 
@@ -136,6 +136,7 @@ Partial Public Class MainPage
             e.Row.Height = 40
         Else
             e.Row.Background = Nothing
+            e.Row.Height = Double.NaN
         End If
     End Sub
 

@@ -56,6 +56,7 @@ Public Class PageTests
         Assert.DoesNotContain(selected, grid.ItemsSource.Cast(Of Object)())
         Assert.Equal(3, Rows().Count(Function(row) row.Contains("ASP, ADO e banco de dados na web")))
         Assert.Null(grid.SelectedItem)
+        Assert.Equal(Rows().Where(Function(row) row.Contains("| Poesias |")), Rows().Where(Function(row) row.Contains("height")))
         Click("DeleteButton")
         Assert.Equal(9, Rows().Length)
         SelectRow(1)

@@ -192,10 +192,13 @@ Namespace System.Windows.Controls
             LoadRows()
         End Sub
 
+        ' Row containers are reused in order, as the plug-in recycles them while the grid scrolls.
         Private Sub LoadRows()
-            rows = ItemsSource.Cast(Of Object).Select(Function(item) New DataGridRow With {.DataContext = item}).ToList()
-            For Each row In rows
-                RaiseEvent LoadingRow(Me, New DataGridRowEventArgs With {.Row = row})
+            Dim items = ItemsSource.Cast(Of Object).ToList()
+            rows = items.Select(Function(item, i) If(i < rows.Count, rows(i), New DataGridRow)).ToList()
+            For i = 0 To rows.Count - 1
+                rows(i).DataContext = items(i)
+                RaiseEvent LoadingRow(Me, New DataGridRowEventArgs With {.Row = rows(i)})
             Next
         End Sub
 
