@@ -44,7 +44,7 @@ Partial Public Class App
 
             ' Any failure while reporting is swallowed, so reporting cannot raise a second
             ' unhandled exception.
-            System.Windows.Browser.HtmlPage.Window.[Eval]("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
+            System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
         Catch
         End Try
     End Sub
